@@ -10,7 +10,7 @@ Imports Autodesk.AutoCAD.EditorInput
 Public Class 绘制注释标记1
     Inherits DrawJig
 
-    Private Ent(1) As Entity     'Entity数组，
+    Friend Ent(1) As Entity     'Entity数组，
     Private EL As Ellipse ' 新建椭圆
     Private PL As Polyline '新建 PL
     Private DBT As DBText
@@ -20,6 +20,13 @@ Public Class 绘制注释标记1
     Private H As Double '椭圆的长和短轴
     Private IY As Int16 = 1
     Private IX As Int16 = 1
+
+    Public Sub New(ByVal PT1 As Point3d, ByVal PT2 As Point3d)
+        '矩形的中心、宽和高
+        StartPt = New Point3d((PT1.X + PT2.X) / 2, (PT1.Y + PT2.Y) / 2, (PT1.Z + PT2.Z) / 2)
+        L = Math.Abs(PT2.X - PT1.X)
+        H = Math.Abs(PT2.Y - PT1.Y)
+    End Sub
 
     Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus
         '请求鼠标在绘图区域内指点

@@ -16,4 +16,10 @@ Module 测试工具
         Return 输出.ToString()
     End Function
 
+    ''' <summary>运行后替身列出的模型空间实体，每个一行。</summary>
+    Function 模型空间(ByVal ParamArray 输入() As String) As String()
+        Dim 输出 = 运行(输入)
+        Return 输出.Substring(输出.IndexOf("模型空间:") + 5).Split({vbLf, vbCr}, StringSplitOptions.RemoveEmptyEntries)
+    End Function
+
 End Module

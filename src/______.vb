@@ -19,10 +19,7 @@ Public Class 绘制注释标记
     Private I As Int16 = 1
 
     Public Sub New(ByVal PT1 As Point3d, ByVal PT2 As Point3d)
-        '矩形的中心、宽和高
-        StartPt = New Point3d((PT1.X + PT2.X) / 2, (PT1.Y + PT2.Y) / 2, (PT1.Z + PT2.Z) / 2)
-        L = Math.Abs(PT2.X - PT1.X)
-        H = Math.Abs(PT2.Y - PT1.Y)
+        注释标记命令.矩形(PT1, PT2, StartPt, L, H)
     End Sub
 
     Protected Overrides Function Sampler(ByVal prompts As JigPrompts) As SamplerStatus

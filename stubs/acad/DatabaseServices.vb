@@ -181,7 +181,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
         '从替身旁的线型文件（.lin 文本格式）中读出一个线型，加入线型表
         Public Sub LoadLineTypeFile(ByVal name As String, ByVal fileName As String)
-            Dim 文件 = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Database).Assembly.Location), fileName)
+            Dim 文件 = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, fileName)
             For Each 行 In IO.File.ReadAllLines(文件)
                 Dim 名 = 行.TrimStart("*"c).Split(","c)(0).Trim()
                 If 行.StartsWith("*") AndAlso String.Equals(名, name, StringComparison.OrdinalIgnoreCase) Then

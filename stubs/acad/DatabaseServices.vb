@@ -33,11 +33,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     '对象的句柄：直接指向数据库中的对象
     Public Structure ObjectId
         Friend 对象 As DBObject
-        Public ReadOnly Property IsNull As Boolean
-            Get
-                Return 对象 Is Nothing
-            End Get
-        End Property
     End Structure
 
     Public Class DBObject

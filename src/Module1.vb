@@ -138,8 +138,8 @@ Module Module1
     End Function
 
     ''' <summary>
-    ''' Any exception is caught and discarded. The transaction is then disposed without Commit, so
-    ''' no change from this call stays.
+    ''' Returns 0 on success. Any exception is caught and -1 is returned. The transaction is then
+    ''' disposed without Commit, so no change from this call stays.
     ''' </summary>
     Public Function CreateLayer(ByVal sLayerName As String, Optional ByVal ColorIndex As Short = 0 _
                              , Optional ByVal LineType As String = "continuous", Optional ByVal LineW As LineWeight = -1 _
@@ -190,6 +190,7 @@ Module Module1
                 TR.Commit()
             End Using
         Catch
+            Return -1
         End Try
     End Function
 

@@ -78,8 +78,8 @@ Public Class 公共函数测试
     End Sub
 
     <Fact>
-    Public Sub CreateLayer新建图层_已有图层不变_线型不存在则不留痕迹()
-        CreateLayer("标注", 1, "dashed", 30, True, False)
+    Public Sub CreateLayer新建图层_已有图层不变_线型不存在则不留痕迹并返回负一()
+        Assert.Equal(0S, CreateLayer("标注", 1, "dashed", 30, True, False))
         Dim 标注 = 图层("标注")
         Assert.Equal(1S, 标注.Color.ColorIndex)
         Assert.Equal(30, CInt(标注.LineWeight))
@@ -94,7 +94,7 @@ Public Class 公共函数测试
         Assert.Equal(1S, 标注.Color.ColorIndex)
 
         Dim 当前层 = db.Clayer
-        CreateLayer("临时", 2, "没有的线型", CurrentLayer:=True)
+        Assert.Equal(-1S, CreateLayer("临时", 2, "没有的线型", CurrentLayer:=True))
         Assert.Null(图层("临时"))
         Assert.Equal(当前层, db.Clayer)
     End Sub

@@ -28,13 +28,15 @@ Public Class 初始化设置
 
     ''' <summary>
     ''' Writes under HKEY_LOCAL_MACHINE, which needs write access there. If the key cannot be opened
-    ''' for writing, or the version is not listed, nothing is written.
+    ''' for writing, or the version is not listed, nothing is written. An error does not escape: it
+    ''' shows 添加失败.
     ''' </summary>
     Sub AutoLoad(ByVal AppName As String, ByVal LoadCtrls As Integer, ByVal ParamArray CMDs() As String)
         '加载程序是,写入启动信息
         '第一个参数,为你本程序的名称,即DESCRIPTION
         '第二个参数,为加载状态 3表示自动加载,4表示能自动加载，也能手动加载
         '第三个参数,表示命令中的命令,语法为 "CMD1","CMD2","CMD3" ...
+        On Error Resume Next '出错时继续,最后由 Err.Number 提示添加失败
 
         '获取程序所在的路径名
         Dim StrPath As String = System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase

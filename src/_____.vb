@@ -50,7 +50,7 @@ Public Class 初始化设置
         RegKey1 = RegLocalKey.OpenSubKey(RegPath, True) '获取相应目录,Ture表示可写
         If RegKey1 IsNot Nothing AndAlso RegPath <> "" Then
             '信息项
-            RegKey1.CreateSubKey(AppName)
+            RegKey1.CreateSubKey(AppName).Close()
             '可写的信息项
             RegKey2 = RegLocalKey.OpenSubKey(RegPath & AppName, True)
             RegKey2.SetValue("loader", StrPath)             '文件路径
@@ -61,13 +61,16 @@ Public Class 初始化设置
             ' Commands are written only for mode 4. Each value name and its value are both the
             ' command name.
             If LoadCtrls = 4 Then '如果加载状态为4,则也要写入所需的命令
-                RegKey2.CreateSubKey("Commands")
+                RegKey2.CreateSubKey("Commands").Close()
                 Dim RegCMD As Microsoft.Win32.RegistryKey = RegLocalKey.OpenSubKey(RegPath & AppName & "\Commands", True)
                 For Each CMD In CMDs
                     RegCMD.SetValue(CMD, CMD)
                 Next CMD
+                RegCMD.Close()
             End If
+            RegKey2.Close()
         End If
+        If RegKey1 IsNot Nothing Then RegKey1.Close()
         If Err.Number > 0 Then MsgBox("添加失败")
     End Sub
     '获取不同CAD版本的注册表中信息的路径

@@ -142,7 +142,7 @@ Module Module1
     ''' disposed without Commit, so no change from this call stays.
     ''' </summary>
     Public Function CreateLayer(ByVal sLayerName As String, Optional ByVal ColorIndex As Short = 0 _
-                             , Optional ByVal LineType As String = "continuous", Optional ByVal LineW As LineWeight = -1 _
+                             , Optional ByVal LineType As String = "continuous", Optional ByVal LineW As LineWeight = LineWeight.ByLayer _
                              , Optional ByVal CurrentLayer As Boolean = False, Optional ByVal IsPrint As Boolean = True) As Short
         '新建图层
         '第一个参数,字符串型,为需要创建的图层名称
@@ -165,7 +165,6 @@ Module Module1
                 If Not laytab.Has(sLayerName) Then
                     newlay.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, ColorIndex)
                     newlay.Name = sLayerName
-                    ' The default -1 is LineWeight.ByLayer.
                     newlay.LineWeight = LineW
                     newlay.IsPlottable = IsPrint '图层是否可被打印
                     laytab.UpgradeOpen()

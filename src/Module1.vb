@@ -17,9 +17,7 @@ Module Module1
         '第二个参数为：Double类型，即这个点到另外一个点的距离
         '第三个参数为：Double类型，即这个点到另外一个点的角度
 
-        Dim NewPt As Point3d
-        NewPt = New Point3d(P.X + Math.Cos(A / 180 * Math.PI) * L, P.Y + Math.Sin(A / 180 * Math.PI) * L, P.Z)
-        Return NewPt
+        Return New Point3d(P.X + Math.Cos(A / 180 * Math.PI) * L, P.Y + Math.Sin(A / 180 * Math.PI) * L, P.Z)
     End Function
     ''' <summary>
     ''' Same rule as the Point3d overload, without Z. Example: P=(0,0), L=2, A=180 gives about
@@ -31,9 +29,7 @@ Module Module1
         '第二个参数为：Double类型，即这个点到另外一个点的距离
         '第三个参数为：Double类型，即这个点到另外一个点的角度
 
-        Dim NewPt As Point2d
-        NewPt = New Point2d(P.X + Math.Cos(A / 180 * Math.PI) * L, P.Y + Math.Sin(A / 180 * Math.PI) * L)
-        Return NewPt
+        Return New Point2d(P.X + Math.Cos(A / 180 * Math.PI) * L, P.Y + Math.Sin(A / 180 * Math.PI) * L)
     End Function
 
     ''' <summary>
@@ -42,9 +38,7 @@ Module Module1
     Public Function GetPointXY(ByVal P As Point3d, ByVal X As Double, ByVal Y As Double) As Point3d
         '计算参考点的偏移量得到新点
 
-        Dim NewPt As Point3d
-        NewPt = New Point3d(P.X + X, P.Y + Y, P.Z)
-        Return NewPt
+        Return New Point3d(P.X + X, P.Y + Y, P.Z)
     End Function
 
     ''' <summary>
@@ -53,7 +47,6 @@ Module Module1
     ''' </summary>
     Public Function GetPointByCorner(ByRef PT1 As Point3d, ByRef PT2 As Point3d) As Boolean
         '矩形两个对角点的获取
-        Dim NewPt As Point3d
         Dim doc As Document
         Dim res As PromptPointResult
         Dim pco As PromptCornerOptions
@@ -65,15 +58,13 @@ Module Module1
         ppo.Message = vbLf & "请选择其中一个角点: "
         res = doc.Editor.GetPoint(ppo)
         If res.Status <> PromptStatus.OK Then Return False
-        NewPt = res.Value
-        PT1 = NewPt
+        PT1 = res.Value
         ' The first point is the base of the rubber-band rectangle shown while the corner is
         ' picked.
-        pco = New PromptCornerOptions(vbLf & "请选择一个对角点:", NewPt)
+        pco = New PromptCornerOptions(vbLf & "请选择一个对角点:", PT1)
         res = doc.Editor.GetCorner(pco)
         If res.Status <> PromptStatus.OK Then Return False
-        NewPt = res.Value
-        PT2 = NewPt
+        PT2 = res.Value
         Return True
     End Function
 
@@ -84,7 +75,6 @@ Module Module1
     Public Function AddEnt(ByVal E As Entity) As ObjectId
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
-        Dim id As ObjectId
 
         Using Ta As Transaction = db.TransactionManager.StartTransaction()
             Dim Ba As BlockTable = Ta.GetObject(db.BlockTableId, OpenMode.ForWrite)
@@ -93,11 +83,10 @@ Module Module1
             Bt.AppendEntity(E)
             Ta.AddNewlyCreatedDBObject(E, True)
             ' The ObjectId is valid only after AppendEntity.
-            id = E.ObjectId
+            AddEnt = E.ObjectId
             ' Without Commit, disposing the transaction would roll the new entity back.
             Ta.Commit()
         End Using
-        AddEnt = id
     End Function
 
     ''' <summary>
